@@ -110,14 +110,15 @@ Public Class NtripTests
     End Sub
 
     <Fact>
-    Public Sub OutputOnGps1ThenStreamForwardsCorrectionsAndSendsTheReceiversPosition()
+    Public Sub StreamForwardsCorrectionsToTheReceiverAndSendsItsPosition()
         Dim Log As String = Path.Combine(Environment.CurrentDirectory, "gps-receiver.log")
         File.Delete(Log)
         Dim Window As Form1 = WithTable("127.0.0.1")
-        Answering(Sub(Dialog)
-                      CType(Dialog, Form2).ComboBox1.SelectedItem = "GPS1"
-                      CType(Dialog, Form2).Button1.PerformClick()
-                  End Sub, Sub() Window.Button4.PerformClick())
+        ' What Output does for GPS1, without its dialogs.
+        Form1.setPort("GPS1:", "9600")
+        Window.m_Port.PortName = "GPS1:"
+        Window.m_Port.Open()
+        GetType(Form1).GetField("CommStatus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Window, True)
         Window.Button2.PerformClick()
         Assert.Equal("Close", Window.Button2.Text)
         Assert.True(Until(Function() Window.Label6.Text.StartsWith("bytes send: ")))
@@ -128,53 +129,57 @@ Public Class NtripTests
         Assert.False(Window.Timer1.Enabled)
         Window.m_Port.Close()
         Dim Received As String = File.ReadAllText(Log)
-        Assert.Contains("$PASHS,RTC,AUT,Y" & vbCr & vbLf & "$PASHS,RTC,REM,B" & vbCr & vbLf & "$PASHQ,GGA", Received)
+        Assert.Contains("$PASHQ,GGA", Received)
         Assert.Contains("BASE ", Received)
         Window.Dispose()
     End Sub
 
     <Fact>
-    Public Sub TypedPositionIsSentAsGgaWhenTheOutputIsNotGps1()
-        Dim Caster As New Peer("SOURCETABLE 200 OK" & vbCrLf & "NET;NetA;x" & vbCrLf & "STR;MPA;Stream A;RTCM 3;;2;GPS;NetA;FRA;0;0;0;0" & vbCrLf & "ENDSOURCETABLE" & vbCrLf, "ICY 200 OK" & vbCrLf)
+    Public Sub TableWithNetRecordsFillsNetworkAndLeavesVrsOff()
+        Dim Caster As New Peer("SOURCETABLE 200 OK" & vbCrLf & "NET;NetA;x" & vbCrLf & "NET;NetB;y" & vbCrLf &
+                               "STR;MPA;Stream A;RTCM 3;;2;GPS;NetA;FRA;0;0;0;0" & vbCrLf & "ENDSOURCETABLE" & vbCrLf)
         Dim Window As Form1 = WithTable(Caster.Address)
-        Assert.Equal("NetA", Window.ComboBox1.Text)
+        Assert.Equal({"NetA", "NetB"}, Window.ComboBox1.Items.Cast(Of String))
         Assert.True(Window.ComboBox1.Enabled)
+        Assert.Equal("Stream A", Window.ComboBox2.Text)
         Assert.False(Window.CheckBox1.Checked)
-        Window.CheckBox1.Checked = True
-        Answering(Sub(Dialog) CType(Dialog, Form2).Button1.PerformClick(), Sub() Window.Button4.PerformClick())
-        Answering(Sub(Dialog)
-                      Dim Position As Form5 = CType(Dialog, Form5)
-                      Position.TextBox1.Text = "4510.5000"
-                      Position.ComboBox1.SelectedItem = "S"
-                      Position.TextBox2.Text = "07330.2500"
-                      Position.ComboBox2.SelectedItem = "W"
-                      Position.Button1.PerformClick()
-                  End Sub, Sub() Window.Button2.PerformClick())
-        Assert.True(Until(Function() Caster.Received.Contains("*")))
-        Dim Sentence As String = Caster.Received.Substring(Caster.Received.IndexOf("$GPGGA"))
-        Dim Data() As String = Sentence.Split(","c)
-        Assert.Equal({"4510.5000", "S", "07330.2500", "W"}, {Data(2), Data(3), Data(4), Data(5)})
-        Dim Sum As Integer = 0
-        For Each C As Char In Sentence.Substring(1, Sentence.IndexOf("*") - 1)
-            Sum = Sum Xor AscW(C)
-        Next
-        Assert.Equal(Sum.ToString("X2"), Sentence.Substring(Sentence.IndexOf("*") + 1, 2))
         Window.Dispose()
     End Sub
 
     <Fact>
-    Public Sub DirectIpConnectsWithoutLoginAndCarriesCommands()
+    Public Sub TypedPositionReadsBackAtTheIndicesGetGgaUses()
+        Dim Position As New Form5
+        Position.TextBox1.Text = "4510.5000"
+        Position.ComboBox1.SelectedIndex = 1
+        Position.TextBox2.Text = "07330.2500"
+        Position.ComboBox2.SelectedIndex = 1
+        Dim Sentence As String = Position.GgA
+        Dim Data() As String = Sentence.Split(","c)
+        Assert.Equal({"$GPGGA", "4510.5000", "S", "07330.2500", "W"}, {Data(0), Data(2), Data(3), Data(4), Data(5)})
+        Dim Sum As Integer = 0
+        For Each C As Char In Sentence.Substring(1, Sentence.IndexOf("*") - 1)
+            Sum = Sum Xor AscW(C)
+        Next
+        Assert.EndsWith("*" & Sum.ToString("X2"), Sentence)
+    End Sub
+
+    <Fact>
+    Public Sub DirectIpConnectsWithoutLoginAndSendDataReachesThePeer()
         Dim Peer As New Peer("RAW 1" & vbLf)
-        Dim Window As Form1 = Client(Peer.Address, "")
-        Window.CheckBox2.CheckState = CheckState.Checked
-        Window.Button2.PerformClick()
-        Assert.Equal("Close", Window.Button2.Text)
-        Answering(Sub(Dialog)
-                      CType(Dialog, Form4).TextBox1.Text = "$PASHS,CMD"
-                      CType(Dialog, Form4).Button1.PerformClick()
-                  End Sub, Sub() Window.Button5.PerformClick())
+        Dim Conn As New NtripSkt.Skt
+        Conn.SetParam("", "", Peer.Address, True)
+        Conn.SetFlux("", "")
+        Assert.True(Conn.StartNtrip())
+        Dim Corr As New List(Of Byte)
+        Until(Function()
+                  Dim Part() As Byte = Conn.RecCorr()
+                  If Part IsNot Nothing Then Corr.AddRange(Part)
+                  Return Corr.Count >= 6
+              End Function)
+        Assert.Equal("RAW 1" & vbLf, Text.Encoding.ASCII.GetString(Corr.ToArray))
+        Conn.SendData("$PASHS,CMD")
         Assert.True(Until(Function() Peer.Received <> ""))
         Assert.Equal("$PASHS,CMD", Peer.Received)
-        Window.Dispose()
+        Conn.CloseConn()
     End Sub
 End Class

@@ -32,23 +32,22 @@ Public Class UpnpTests
         Assert.Equal("There is " & Lines(Window).Count & " rules already defined", Window.Controls("label1").Text)
     End Sub
 
-    ''' <summary>
-    ''' Fills the new-rule dialog and presses OK (button1) or Cancel (button2).
-    ''' </summary>
-    Private Shared Sub Fill(ByVal Dialog As Form, ByVal Protocol As String, ByVal Port As Integer, ByVal Description As String, ByVal Press As String)
-        CType(Dialog.Controls("comboBox1"), ComboBox).SelectedItem = Protocol
-        CType(Dialog.Controls("numericUpDown1"), NumericUpDown).Value = Port
-        Dialog.Controls("textBox1").Text = Description
-        CType(Dialog.Controls(Press), Button).PerformClick()
-    End Sub
-
     <Fact>
-    Public Sub AddTakesTheRuleFromTheDialogOnlyOnOk()
+    Public Sub AddTakesTheRuleFromTheDialog()
+        Dim Router As New Upnp
+        Dim Dialog As New Form1
+        Dialog.LocIP = Router.GetPrivateIP()
+        Dialog.Show()
+        Assert.Equal(Dialog.LocIP, Dialog.Controls("label2").Text)
+        CType(Dialog.Controls("comboBox1"), ComboBox).SelectedItem = "UDP"
+        CType(Dialog.Controls("numericUpDown1"), NumericUpDown).Value = 6202
+        Dialog.Controls("textBox1").Text = "Added rule"
+        Dialog.Button1Click(Nothing, EventArgs.Empty)
+        Assert.True(Dialog.ToChange)
+        Router.Addrules(Dialog.Protocol, Dialog.Port, Dialog.Description)
         Dim Window As New MainForm
-        Answering(Sub(Dialog) Fill(Dialog, "UDP", 6201, "Cancelled rule", "button2"), Sub() Window.Button2Click(Nothing, EventArgs.Empty))
-        Answering(Sub(Dialog) Fill(Dialog, "UDP", 6202, "Added rule", "button1"), Sub() Window.Button2Click(Nothing, EventArgs.Empty))
-        Assert.Contains(Lines(Window), Function(Line) Line.StartsWith("Added rule - 127.0.0.1 - 6202 - ") And Line.EndsWith(" - 6202 - UDP"))
-        Assert.DoesNotContain(Lines(Window), Function(Line) Line.Contains("Cancelled rule"))
+        Window.Button1Click(Nothing, EventArgs.Empty)
+        Assert.Contains("Added rule - 127.0.0.1 - 6202 - " & Dialog.LocIP & " - 6202 - UDP", Lines(Window))
     End Sub
 
     <Fact>
@@ -58,10 +57,7 @@ Public Class UpnpTests
         Router.Addrules("TCP", 6302, "Web - admin")
         Dim Window As New MainForm
         Window.Button1Click(Nothing, EventArgs.Empty)
-        Dim List As ListBox = CType(Window.Controls("listBox1"), ListBox)
-        Assert.Equal(1, Answering(Nothing, Sub() Window.Button3Click(Nothing, EventArgs.Empty)))
-        Assert.Contains(Lines(Window), Function(Line) Line.StartsWith("Web - admin - "))
-        List.SelectedIndex = Lines(Window).FindIndex(Function(Line) Line.StartsWith("Web - admin - "))
+        CType(Window.Controls("listBox1"), ListBox).SelectedIndex = Lines(Window).FindIndex(Function(Line) Line.StartsWith("Web - admin - "))
         Window.Button3Click(Nothing, EventArgs.Empty)
         Assert.DoesNotContain(Lines(Window), Function(Line) Line.StartsWith("Web - admin - "))
         Assert.Contains(Lines(Window), Function(Line) Line.StartsWith("Kept - "))

@@ -39,15 +39,18 @@ Namespace NtripSkt
             CloseConn()
             Try
                 Client = New TcpClient(Host, PortNo)
-            Catch ex As SocketException
+            Catch ex As Exception
                 Return False
             End Try
             If Request <> "" Then SendData(Request & "User-Agent: NTRIP GALLARA-Client/1.0" & vbCrLf & vbCrLf)
             Return True
         End Function
 
+        ''' <summary>
+        ''' Asks for the source table: True when the caster answers within 10 s.
+        ''' </summary>
         Public Function OpenConnection() As Boolean
-            Return Connect("GET / HTTP/1.0" & vbCrLf)
+            Return Connect("GET / HTTP/1.0" & vbCrLf) AndAlso Client.Client.Poll(10000000, SelectMode.SelectRead)
         End Function
 
         ''' <summary>

@@ -67,7 +67,7 @@ Namespace OpenNETCF.IO.Serial
             Dim FileName As String = If(PortName.EndsWith(":"), PortName.TrimEnd(":"c), PortName)
             Writer = New FileStream(FileName, FileMode.Open, FileAccess.Write, FileShare.ReadWrite)
             Reader = New FileStream(FileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
-            Process.Start("stty", "-F """ & FileName & """ " & CInt(Settings.BaudRate) & " cs8 -parenb -cstopb raw -echo min 0 time 1").WaitForExit()
+            Process.Start("stty", "-F """ & FileName & """ " & CInt(Settings.BaudRate) & " cs" & Settings.ByteSize & " -parenb -cstopb raw -echo min 0 time 1").WaitForExit()
             Dim Context As SynchronizationContext = If(SynchronizationContext.Current, New SynchronizationContext)
             Dim Input As FileStream = Reader
             Dim ReadThread As New Thread(
