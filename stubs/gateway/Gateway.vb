@@ -36,11 +36,11 @@ Module Gateway
                 Dim Invoked As XmlNode = Request.GetElementsByTagName("Body", "http://schemas.xmlsoap.org/soap/envelope/")(0).FirstChild
                 Try
                     Answer = Envelope("<u:" & Invoked.LocalName & "Response xmlns:u=""" & WanIp & """>" & Action(Invoked) & "</u:" & Invoked.LocalName & "Response>")
-                Catch ex As ArgumentException
+                Catch ex As UPnPError
                     Context.Response.StatusCode = 500
                     Answer = Envelope("<s:Fault><faultcode>s:Client</faultcode><faultstring>UPnPError</faultstring><detail>" &
-                        "<UPnPError xmlns=""urn:schemas-upnp-org:control-1-0""><errorCode>" & ex.ParamName & "</errorCode>" &
-                        "<errorDescription>" & ex.Message.Split(vbCr(0), vbLf(0))(0) & "</errorDescription></UPnPError></detail></s:Fault>")
+                        "<UPnPError xmlns=""urn:schemas-upnp-org:control-1-0""><errorCode>" & ex.Code & "</errorCode>" &
+                        "<errorDescription>" & ex.Message & "</errorDescription></UPnPError></detail></s:Fault>")
                 End Try
             End If
             Context.Response.ContentType = "text/xml; charset=""utf-8"""
@@ -51,8 +51,7 @@ Module Gateway
     End Sub
 
     ''' <summary>
-    ''' Carries out a SOAP action and returns its output arguments. A UPnP error is thrown as an
-    ''' ArgumentException whose ParamName is the error code.
+    ''' Carries out a SOAP action and returns its output arguments, or throws its UPnP error.
     ''' </summary>
     Function Action(ByVal Invoked As XmlNode) As String
         Dim Arg = Function(Name As String) Invoked(Name).InnerText
@@ -61,7 +60,7 @@ Module Gateway
                 Return "<NewExternalIPAddress>127.0.0.1</NewExternalIPAddress>"
             Case "GetGenericPortMappingEntry"
                 Dim Index As Integer = CInt(Arg("NewPortMappingIndex"))
-                If Index >= Mappings.Count Then Throw New ArgumentException("SpecifiedArrayIndexInvalid", "713")
+                If Index >= Mappings.Count Then Throw New UPnPError(713, "SpecifiedArrayIndexInvalid")
                 Dim M() As String = Mappings(Index)
                 Return "<NewRemoteHost></NewRemoteHost><NewExternalPort>" & M(0) & "</NewExternalPort><NewProtocol>" & M(1) &
                     "</NewProtocol><NewInternalPort>" & M(2) & "</NewInternalPort><NewInternalClient>" & M(3) &
@@ -74,12 +73,22 @@ Module Gateway
                 Return ""
             Case "DeletePortMapping"
                 If Mappings.RemoveAll(Function(M) M(0) = Arg("NewExternalPort") And M(1) = Arg("NewProtocol")) = 0 Then
-                    Throw New ArgumentException("NoSuchEntryInArray", "714")
+                    Throw New UPnPError(714, "NoSuchEntryInArray")
                 End If
                 Return ""
         End Select
-        Throw New ArgumentException("Invalid Action", "401")
+        Throw New UPnPError(401, "Invalid Action")
     End Function
+
+    Class UPnPError
+        Inherits Exception
+        Public ReadOnly Code As Integer
+
+        Sub New(ByVal Code As Integer, ByVal Description As String)
+            MyBase.New(Description)
+            Me.Code = Code
+        End Sub
+    End Class
 
     Function Envelope(ByVal Body As String) As String
         Return "<?xml version=""1.0""?><s:Envelope xmlns:s=""http://schemas.xmlsoap.org/soap/envelope/"" " &
