@@ -33,12 +33,14 @@ Namespace NtripSkt
         End Sub
 
         ''' <summary>
-        ''' Connects and sends Request; False when the caster cannot be reached.
+        ''' Connects, with reads waiting 10 s at most, and sends Request; False when the caster cannot
+        ''' be reached.
         ''' </summary>
         Private Function Connect(ByVal Request As String) As Boolean
             CloseConn()
             Try
                 Client = New TcpClient(Host, PortNo)
+                Client.ReceiveTimeout = 10000
             Catch ex As Exception
                 Return False
             End Try
@@ -59,7 +61,6 @@ Namespace NtripSkt
         Public Function GetTable() As String
             Dim Table As New System.Text.StringBuilder
             Dim Buffer(4095) As Byte
-            Client.ReceiveTimeout = 10000
             Do
                 Dim Count As Integer = Client.GetStream.Read(Buffer, 0, Buffer.Length)
                 If Count = 0 Then Exit Do
@@ -78,7 +79,6 @@ Namespace NtripSkt
                            Convert.ToBase64String(System.Text.Encoding.ASCII.GetBytes(User & ":" & Pwd)) & vbCrLf) Then Return False
             Dim Answer As New List(Of Byte)
             Dim Buffer(4095) As Byte
-            Client.ReceiveTimeout = 10000
             Try
                 Do
                     Dim Count As Integer = Client.GetStream.Read(Buffer, 0, Buffer.Length)
