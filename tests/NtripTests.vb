@@ -123,7 +123,7 @@ Public Class NtripTests
         Assert.Equal("Close", Window.Button2.Text)
         Assert.True(Until(Function() Window.Label6.Text.StartsWith("bytes send: ")))
         Dim Gga As String = GetType(Form1).GetField("GGA", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Window)
-        Assert.Matches("^\$GPGGA,\d{6}\.00,4807\.0380,N,01131\.0000,E,.*\*[0-9A-F]{2}$", Gga)
+        Assert.Matches("^\$GPGGA,\d{6}\.00,4807\.0380,N,01131\.0000,E,.*\*[0-9A-F]{2}\r\n$", Gga)
         Window.Button2.PerformClick()
         Assert.Equal("Connect", Window.Button2.Text)
         Assert.False(Window.Timer1.Enabled)
@@ -131,6 +131,25 @@ Public Class NtripTests
         Dim Received As String = File.ReadAllText(Log)
         Assert.Contains("$PASHQ,GGA", Received)
         Assert.Contains("BASE ", Received)
+        Window.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ReceiverThatNeverAnswersLeavesTheStreamRunning()
+        Dim Window As Form1 = WithTable("127.0.0.1")
+        Form1.setPort("GPS1:", "9600")
+        Window.m_Port.PortName = "/dev/null"
+        Window.m_Port.Open()
+        GetType(Form1).GetField("CommStatus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Window, True)
+        ' Ends an endless wait for the position, so that the test fails rather than hangs.
+        Using Late As New Threading.Timer(Sub(State) GetType(Form1).GetField("GGA", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Window, "late"), Nothing, 30000, Timeout.Infinite)
+            Dim Started As Date = Date.Now
+            Window.Button2.PerformClick()
+            Assert.InRange((Date.Now - Started).TotalSeconds, 0, 20)
+        End Using
+        Assert.True(Until(Function() Window.Label6.Text.StartsWith("bytes send: ")))
+        Window.Button2.PerformClick()
+        Window.m_Port.Close()
         Window.Dispose()
     End Sub
 

@@ -13,6 +13,10 @@ Public Class Upnp
     ''' Stays Nothing unless a device with exactly the description below is reported.
     ''' </summary>
     Dim m_Device As String
+    ''' <summary>
+    ''' Held for the whole search, so that the finder is not collected before it completes.
+    ''' </summary>
+    Dim myDeviceFinder As UPNPLib.UPnPDeviceFinderClass
 
     Public Sub New()
         myDeviceFinderCallback = New myUPnPDeviceFinderCallback
@@ -40,7 +44,7 @@ Public Class Upnp
         IsAvailable = False
         Dim os As String = My.Computer.Info.OSFullName
         If os <> "WINDOWS2000" Then
-            Dim myDeviceFinder As UPNPLib.UPnPDeviceFinderClass = New UPNPLib.UPnPDeviceFinderClass
+            myDeviceFinder = New UPNPLib.UPnPDeviceFinderClass
             Dim myFinder As Int32 = myDeviceFinder.CreateAsyncFind("upnp:rootdevice", 0, myDeviceFinderCallback)
             myDeviceFinder.StartAsyncFind(myFinder)
             Return True
@@ -83,18 +87,24 @@ Public Class Upnp
         Dim Mapping As IStaticPortMappingCollection
         Dim Nat As NATUPNPLib.UPnPNATClass = New NATUPNPLib.UPnPNATClass()
         Mapping = Nat.StaticPortMappingCollection()
+        ' Nothing when no gateway offers port mapping.
+        If Mapping Is Nothing Then Return "0"
         Return Mapping.Count.ToString
     End Function
 
     Public Function GetRules() As String()
-        ' Has 101 slots, indices 0 to 100. Unfilled slots stay Nothing, which the caller reads as
-        ' the end of the list.
+        ' Starts with 101 slots and grows so that the slot after the last rule stays Nothing, which
+        ' the caller reads as the end of the list.
         Dim Tmp(100) As String
         Dim item As String
         Dim Mapping As IStaticPortMappingCollection
         Dim Nat As NATUPNPLib.UPnPNATClass = New NATUPNPLib.UPnPNATClass()
         Dim Map As IStaticPortMapping
         Mapping = Nat.StaticPortMappingCollection()
+        If Mapping Is Nothing Then
+            MsgBox("Unable to get rules list...", MsgBoxStyle.Critical, "Error")
+            Return Tmp
+        End If
         Dim cmp As Integer = 0
         For Each Map In Mapping
             Try
@@ -106,6 +116,7 @@ Public Class Upnp
                 ' On failure the rules read so far are still returned.
                 Return Tmp
             End Try
+            If cmp = Tmp.GetUpperBound(0) Then ReDim Preserve Tmp(cmp * 2)
             Tmp(cmp) = item
             cmp = cmp + 1
         Next

@@ -26,7 +26,7 @@ Public Class Form1
 
 	Private Conn As Skt = New Skt()  'NTRIP_MMce.NtripSkt.Skt
 
-    Private GGA As String
+    Private GGA As String = ""
 
 	Public Sub New()
 		MyBase.New()
@@ -181,6 +181,7 @@ Public Class Form1
 			Conn.SetFlux(ComboBox1.Text, strmC)
 			If Not Conn.StartNtrip() Then
 				MsgBox("Unable to open connection !...", MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly)
+				Exit Sub
 			Else
 				If CommStatus = False Then                              '########################  demander si on ouvre  le port com
 					Dim i As MsgBoxResult = MsgBox("Com output close" & vbCrLf & _
@@ -408,18 +409,22 @@ Public Class Form1
         CommBuffer = m_Port.Input()
         If CommBuffer.Length > 0 Then
             Buffer += System.Text.Encoding.ASCII.GetString(CommBuffer, 0, CommBuffer.Length)
-            Deb = Buffer.IndexOf("GPG")
+            ' The search starts at index 1, because the sentence starts one character before "GPG",
+            ' at its leading '$': a "GPG" at index 0 has lost it and is passed over. Fin is the LF
+            ' that follows it.
+            Deb = Buffer.IndexOf("GPG", 1)
             Fin = -1
-            ' Deb > 0 means a "GPG" at index 0 is never taken, because the sentence starts one
-            ' character earlier, at its leading '$'. Fin is the LF that follows it.
             If Deb > 0 Then Fin = Buffer.IndexOf(Lf, Deb)
             If (Deb > 0 And Fin > 0) Then                           '''''''''''''''''' detection des deux premier car'
-                ' Keeps Deb-1 up to Fin-2 and drops the CR LF. Example: "$GPGGA,1" + CR + LF gives
-                ' Deb=1 and Fin=9, so Substring(0, 8) = "$GPGGA,1". The whole buffer is then
+                ' Keeps Deb-1 up to Fin, with the CR LF that ends the sentence. Example: "$GPGGA,1"
+                ' + CR + LF gives Deb=1 and Fin=9, so Substring(0, 10). The whole buffer is then
                 ' cleared, including any bytes after the LF.
-                GGA = (Buffer.Substring(Deb - 1, Fin - Deb))
+                GGA = (Buffer.Substring(Deb - 1, Fin - Deb + 2))
                 Buffer = ""
                 Label6.Text = "GGA received"
+            ElseIf Deb = -1 Then
+                ' No sentence yet: only the last three characters are kept, as they may start one.
+                Buffer = Buffer.Substring(Math.Max(0, Buffer.Length - 3))
             End If
 
         End If
@@ -532,9 +537,11 @@ Public Class Form1
         If CommStatus Then
             m_Port.Output = System.Text.Encoding.ASCII.GetBytes(CdeToS)
             TxEnd = False
-            ' Waits until DataReceived stores a sentence. If GGA already holds one, the old
-            ' sentence is used at once.
-            While GGA = ""
+            ' Waits until DataReceived stores a sentence, 5 s at most: without an answer nothing is
+            ' sent now, and the timer sends the position once it arrives. If GGA already holds one,
+            ' the old sentence is used at once.
+            Dim Limite As Date = Now.AddSeconds(5)
+            While GGA = "" And Now < Limite
                 Application.DoEvents()
             End While
             Conn.SendData(GGA)          '################################   envoyer pour garder le ******** lien
