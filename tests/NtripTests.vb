@@ -69,6 +69,26 @@ Public Class NtripTests
     End Function
 
     ''' <summary>
+    ''' A private field of Form1.
+    ''' </summary>
+    Private Shared Function Field(ByVal Name As String) As Reflection.FieldInfo
+        Return GetType(Form1).GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+    End Function
+
+    ''' <summary>
+    ''' The caster's table, then what Output does for GPS1, without its dialogs, with the receiver on
+    ''' the device file Device.
+    ''' </summary>
+    Private Shared Function OnGps1(ByVal Device As String) As Form1
+        Dim Window As Form1 = WithTable("127.0.0.1")
+        Form1.setPort("GPS1:", "9600")
+        Window.m_Port.PortName = Device
+        Window.m_Port.Open()
+        Field("CommStatus").SetValue(Window, True)
+        Return Window
+    End Function
+
+    ''' <summary>
     ''' A file beside the program, where it keeps GallaraCli.INI and tamod.txt.
     ''' </summary>
     Private Shared Function Beside(ByVal Name As String) As String
@@ -113,16 +133,11 @@ Public Class NtripTests
     Public Sub StreamForwardsCorrectionsToTheReceiverAndSendsItsPosition()
         Dim Log As String = Path.Combine(Environment.CurrentDirectory, "gps-receiver.log")
         File.Delete(Log)
-        Dim Window As Form1 = WithTable("127.0.0.1")
-        ' What Output does for GPS1, without its dialogs.
-        Form1.setPort("GPS1:", "9600")
-        Window.m_Port.PortName = "GPS1:"
-        Window.m_Port.Open()
-        GetType(Form1).GetField("CommStatus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Window, True)
+        Dim Window As Form1 = OnGps1("GPS1:")
         Window.Button2.PerformClick()
         Assert.Equal("Close", Window.Button2.Text)
         Assert.True(Until(Function() Window.Label6.Text.StartsWith("bytes send: ")))
-        Dim Gga As String = GetType(Form1).GetField("GGA", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Window)
+        Dim Gga As String = Field("GGA").GetValue(Window)
         Assert.Matches("^\$GPGGA,\d{6}\.00,4807\.0380,N,01131\.0000,E,.*\*[0-9A-F]{2}\r\n$", Gga)
         Window.Button2.PerformClick()
         Assert.Equal("Connect", Window.Button2.Text)
@@ -136,13 +151,9 @@ Public Class NtripTests
 
     <Fact>
     Public Sub ReceiverThatNeverAnswersLeavesTheStreamRunning()
-        Dim Window As Form1 = WithTable("127.0.0.1")
-        Form1.setPort("GPS1:", "9600")
-        Window.m_Port.PortName = "/dev/null"
-        Window.m_Port.Open()
-        GetType(Form1).GetField("CommStatus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Window, True)
+        Dim Window As Form1 = OnGps1("/dev/null")
         ' Ends an endless wait for the position, so that the test fails rather than hangs.
-        Using Late As New Threading.Timer(Sub(State) GetType(Form1).GetField("GGA", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Window, "late"), Nothing, 30000, Timeout.Infinite)
+        Using Late As New Threading.Timer(Sub(State) Field("GGA").SetValue(Window, "late"), Nothing, 30000, Timeout.Infinite)
             Dim Started As Date = Date.Now
             Window.Button2.PerformClick()
             Assert.InRange((Date.Now - Started).TotalSeconds, 0, 20)
