@@ -66,7 +66,7 @@ Public Class Form1
 	Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
 		Dim cpt As Integer = 0
 		Dim cpt1 As Integer = 0
-		Dim UBound As Integer
+		Dim Last As Integer
 
 
 		' The button caption is the connection state. "Close" means a stream is running.
@@ -118,10 +118,10 @@ Public Class Form1
 				' Records are split on LF, and CR is removed. A '!' inside the table text would
 				' also split a record.
 				ComData = Comps.Split(Convert.ToChar("!"))	                'Tableau 1 record par ligne
-				UBound = Microsoft.VisualBasic.UBound(ComData)	            'Taille du tableau
+				Last = UBound(ComData)	            'Taille du tableau
 				Dim i As Integer
 
-				For i = 0 To UBound                                         'On boucle sur tous les records
+				For i = 0 To Last                                           'On boucle sur tous les records
 					Dim dt() As String = ComData(i).Split(Convert.ToChar(";"))  '2ème découpage 1 champ par case
 					Select Case dt(0)	'On découpe le record et 
 						Case "NET"
@@ -185,7 +185,7 @@ Public Class Form1
 			Else
 				If CommStatus = False Then                              '########################  demander si on ouvre  le port com
 					Dim i As MsgBoxResult = MsgBox("Com output close" & vbCrLf & _
-					  "Open ?", CType(MsgBoxStyle.YesNo, MsgBoxStyle), "Alert")
+					  "Open ?", MsgBoxStyle.YesNo, "Alert")
 					If i = MsgBoxResult.Yes Then
 						Ocomm()
 					End If
@@ -419,7 +419,7 @@ Public Class Form1
                 ' Keeps Deb-1 up to Fin, with the CR LF that ends the sentence. Example: "$GPGGA,1"
                 ' + CR + LF gives Deb=1 and Fin=9, so Substring(0, 10). The whole buffer is then
                 ' cleared, including any bytes after the LF.
-                GGA = (Buffer.Substring(Deb - 1, Fin - Deb + 2))
+                GGA = Buffer.Substring(Deb - 1, Fin - Deb + 2)
                 Buffer = ""
                 Label6.Text = "GGA received"
             ElseIf Deb = -1 Then
@@ -444,7 +444,6 @@ Public Class Form1
         Static ntotftp As Int32
         Static Ncpt2 As Int32
         'recévoir les données
-        Dim Buff(1) As Byte
         If Conn.ConnectionAvailable() Then
 
             Dim Corr() As Byte
@@ -473,7 +472,7 @@ Public Class Form1
                 ntotftp += Corr.Length
                 ' Mod 999 keeps Value within 0..998, under the Maximum of 1000 set at connect.
                 ' Example: 2500 bytes shows 502.
-                ProgressBar1.Value = (ntotftp Mod 999)
+                ProgressBar1.Value = ntotftp Mod 999
                 Label6.Text = "bytes send: " + ntotftp.ToString
 
 
