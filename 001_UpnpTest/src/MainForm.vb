@@ -48,7 +48,7 @@ Public Class MainForm
 
     Sub Button3Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim Index As Integer
-        Dim Mde() As String
+        Dim Fields() As String
         Dim Remove As String
         Index = listBox1.SelectedIndex
         If Index = -1 Then
@@ -57,8 +57,8 @@ Public Class MainForm
         End If
         Remove = listBox1.Items(Index)
 
-        Mde = Remove.Split("-")
-        UpnpClass.RemoveRules(CInt(Mde(Mde.Length - 4)), Mde(Mde.Length - 1))
+        Fields = Remove.Split("-")
+        UpnpClass.RemoveRules(CInt(Fields(Fields.Length - 4)), Fields(Fields.Length - 1))
         listBox1.Items.Clear()
         Button1Click(Me, e)
     End Sub
@@ -72,7 +72,7 @@ Public Class MainForm
         progressBar1.Value = 0
         progressBar1.Enabled = False
         label2.Text = ""
-        label3.Text = (UpnpClass.DevFound.ToString + " UPNP device(s) found")
+        label3.Text = UpnpClass.DevFound.ToString + " UPNP device(s) found"
         label4.Text = UpnpClass.DevName
     End Sub
 

@@ -110,7 +110,7 @@ Public Class Upnp
             Try
                 ' MainForm reads fields from the end of this string, so the order and the " - "
                 ' separator must stay as they are.
-                item = (Map.Description + " - " + Map.ExternalIPAddress.ToString + " - " + Map.ExternalPort.ToString + " - " + Map.InternalClient.ToString + " - " + Map.InternalPort.ToString + " - " + Map.Protocol)
+                item = Map.Description + " - " + Map.ExternalIPAddress.ToString + " - " + Map.ExternalPort.ToString + " - " + Map.InternalClient.ToString + " - " + Map.InternalPort.ToString + " - " + Map.Protocol
             Catch ex As Exception
                 MsgBox("Unable to get rules list...", MsgBoxStyle.Critical, "Error")
                 ' On failure the rules read so far are still returned.
